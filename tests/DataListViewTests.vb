@@ -1,0 +1,24 @@
+Imports Xunit
+
+Public Class DataListViewTests
+
+	Private Const People As String = "<people><person><name>Carol</name><city>Oslo</city><age>41</age></person>" &
+		"<person><name>Alice</name><city>Lyon</city><age>25</age></person>" &
+		"<person><name>Bob</name><city>Porto</city><age>33</age></person></people>"
+
+	Private Shared Function Names(ByVal list As DataListView) As String
+		Return String.Join(",", list.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+	End Function
+
+	<Fact>
+	Public Sub LoadListsFieldsAsColumnsAndRecordsAsItems()
+		Dim list As New DataListView
+		list.Load(People)
+		Assert.Equal({"name", "city", "age"}, list.Columns.Cast(Of ColumnHeader).Select(Function(column) column.Text))
+		Assert.Equal("Carol,Alice,Bob", Names(list))
+		Assert.Equal({"Carol", "Oslo", "41"}, list.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(subItem) subItem.Text))
+
+		Assert.Throws(Of IndexOutOfRangeException)(Sub() list.Load("<empty/>"))
+	End Sub
+
+End Class
