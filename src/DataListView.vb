@@ -12,7 +12,7 @@ Public Class DataListView
 #Region "Class variables"
 	Private m_data As DataTable = Nothing
 	Private m_viewOfData As DataView = Nothing
-	Private m_columnSorted As Integer = 0
+	Private m_columnSorted As Integer = -1
 	Private m_rowFilter As String = ""
 #End Region
 
@@ -82,7 +82,7 @@ Public Class DataListView
 		Me.m_viewOfData.Sort = Me.m_data.Columns(colPos).ColumnName
 
 		' A second click on the sorted column sorts descending and stores -1, so the next click
-		' sorts ascending. The field starts at 0, so a first click on column 0 sorts descending.
+		' sorts ascending.
 		If Me.m_columnSorted = colPos Then
 			Me.m_viewOfData.Sort = Me.m_viewOfData.Sort & " DESC"
 			Me.m_columnSorted = -1

@@ -6,6 +6,14 @@ Public Class DataListViewTests
 		"<person><name>Alice</name><city>Lyon</city><age>25</age></person>" &
 		"<person><name>Bob</name><city>Porto</city><age>33</age></person></people>"
 
+	Private Class HeaderClickList
+		Inherits DataListView
+
+		Public Sub ClickHeader(ByVal column As Integer)
+			Me.OnColumnClick(New ColumnClickEventArgs(column))
+		End Sub
+	End Class
+
 	Private Shared Function Names(ByVal list As DataListView) As String
 		Return String.Join(",", list.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
 	End Function
@@ -19,6 +27,18 @@ Public Class DataListViewTests
 		Assert.Equal({"Carol", "Oslo", "41"}, list.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(subItem) subItem.Text))
 
 		Assert.Throws(Of IndexOutOfRangeException)(Sub() list.Load("<empty/>"))
+	End Sub
+
+	<Fact>
+	Public Sub HeaderClicksSortAscendingThenDescending()
+		Dim list As New HeaderClickList
+		list.Load(People)
+		list.ClickHeader(0)
+		Assert.Equal("Alice,Bob,Carol", Names(list))
+		list.ClickHeader(0)
+		Assert.Equal("Carol,Bob,Alice", Names(list))
+		list.ClickHeader(1)
+		Assert.Equal("Alice,Carol,Bob", Names(list))
 	End Sub
 
 End Class
