@@ -49,6 +49,7 @@ Public Class DataListView
 		' Only the first table is shown, and XML that yields no table throws here.
 		Me.m_data = ds.Tables(0)
 		Me.m_viewOfData = New DataView(Me.m_data)
+		Me.m_viewOfData.RowFilter = Me.m_rowFilter
 
 		'Define columns
 		Me.Columns.Clear()

@@ -41,4 +41,19 @@ Public Class DataListViewTests
 		Assert.Equal("Alice,Carol,Bob", Names(list))
 	End Sub
 
+	<Fact>
+	Public Sub RowFilterListsOnlyMatchingRecords()
+		Dim list As New DataListView
+		list.Load(People)
+		list.RowFilter = "age > 30"
+		Assert.Equal("Carol,Bob", Names(list))
+		list.RowFilter = ""
+		Assert.Equal("Carol,Alice,Bob", Names(list))
+
+		Dim filteredFirst As New DataListView
+		filteredFirst.RowFilter = "age > 30"
+		filteredFirst.Load(People)
+		Assert.Equal("Carol,Bob", Names(filteredFirst))
+	End Sub
+
 End Class
