@@ -50,6 +50,7 @@ Public Class DataListView
 		Me.m_data = ds.Tables(0)
 		Me.m_viewOfData = New DataView(Me.m_data)
 		Me.m_viewOfData.RowFilter = Me.m_rowFilter
+		Me.m_columnSorted = -1
 
 		'Define columns
 		Me.Columns.Clear()

@@ -39,6 +39,9 @@ Public Class DataListViewTests
 		Assert.Equal("Carol,Bob,Alice", Names(list))
 		list.ClickHeader(1)
 		Assert.Equal("Alice,Carol,Bob", Names(list))
+		list.Load(People)
+		list.ClickHeader(1)
+		Assert.Equal("Alice,Carol,Bob", Names(list))
 	End Sub
 
 	<Fact>
